@@ -1,0 +1,5 @@
+''' <summary>
+''' Interaction logic for App.xaml
+''' </summary>
+Partial Public Class Application
+End Class
