@@ -298,7 +298,7 @@ Partial Public Class MainWindow
         If IO.File.Exists(screenshotFile) Then
             IO.File.Delete(screenshotFile)
         End If
-        Using bitmap As New Bitmap(totalWidth, totalHeight, PixelFormat.Format32bppArgb)
+        Using bitmap As New Bitmap(totalWidth, totalHeight, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
             Using g As Graphics = Graphics.FromImage(bitmap)
                 ' Clearing to Transparent keeps areas that no monitor covers transparent in the
                 ' PNG, for example below a shorter monitor.
@@ -317,7 +317,7 @@ Partial Public Class MainWindow
                     ' -1920 lands at x 0, and one at Left 0 lands at x 1920.
                     Dim x As Integer = monitor.Left - monitors.Min(Function(m) m.Left)
                     Dim y As Integer = monitor.Top - monitors.Min(Function(m) m.Top)
-                    Using bitmapMonitor As New Bitmap(width, height, PixelFormat.Format32bppArgb)
+                    Using bitmapMonitor As New Bitmap(width, height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
                         Using gMonitor As Graphics = Graphics.FromImage(bitmapMonitor)
                             ' GDI+ calls on gMonitor fail while its HDC is held, so the HDC is
                             ' released right after BitBlt.
@@ -599,6 +599,7 @@ Partial Public Class MainWindow
             Dim screenshotDataBase64 As String = "emptyPath"
             Dim attachmentDataBase64 As String = "emptyPath"
 
+            Try
             If Not screenshotPath Is "emptyPath" Then
                 screenshotDataBase64 = Convert.ToBase64String(IO.File.ReadAllBytes(screenshotPath))
             End If
@@ -626,7 +627,6 @@ Partial Public Class MainWindow
             Dim ticketJson As String = JsonConvert.SerializeObject(ticket)
 
             'FINAL API CALL
-            Try
                 Using client = New HttpClient()
                     client.DefaultRequestHeaders.Add("auth", regApiToken)
                     Using content As New StringContent(ticketJson, Encoding.UTF8, "application/json")
