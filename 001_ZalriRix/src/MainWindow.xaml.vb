@@ -465,6 +465,7 @@ Partial Public Class MainWindow
     ''' request throws. It is sent as the auth header either way.
     ''' </summary>
     Private regApiToken As String = ""
+    Private apiUrl As String = If(Environment.GetEnvironmentVariable("ZALRIRIX_API_URL"), "https://api.support.example/")
     Private assembly As Reflection.Assembly = Reflection.Assembly.GetExecutingAssembly()
     Private assemblyVersion As Version = assembly.GetName().Version
     Private versionWithoutRevision As String = String.Format("{0}.{1}.{2}", assemblyVersion.Major, assemblyVersion.Minor, assemblyVersion.Build)
@@ -526,7 +527,7 @@ Partial Public Class MainWindow
             client.DefaultRequestHeaders.Add("computerName", Environment.MachineName)
             client.DefaultRequestHeaders.Add("appLaunch", "True")
             Try
-                Dim response = Await client.GetAsync("https://api.support.example/zalririx-token")
+                Dim response = Await client.GetAsync(apiUrl + "zalririx-token")
                 ' Any response body becomes the token. Only a thrown exception leaves it empty.
                 regApiToken = Await response.Content.ReadAsStringAsync()
             Catch ex As Exception
@@ -540,7 +541,7 @@ Partial Public Class MainWindow
             ' whatever token was obtained.
             client.DefaultRequestHeaders.Add("auth", regApiToken)
             Try
-                Dim response = Await client.GetAsync("https://api.support.example/zalririx-alert")
+                Dim response = Await client.GetAsync(apiUrl + "zalririx-alert")
                 ' A non-success status throws here, and the catch leaves the alert hidden.
                 response.EnsureSuccessStatusCode()
                 Dim alert As String = Await response.Content.ReadAsStringAsync()
@@ -630,7 +631,7 @@ Partial Public Class MainWindow
                 Using client = New HttpClient()
                     client.DefaultRequestHeaders.Add("auth", regApiToken)
                     Using content As New StringContent(ticketJson, Encoding.UTF8, "application/json")
-                        Dim response = Await client.PostAsync("https://api.support.example/zalririx-ticket", content)
+                        Dim response = Await client.PostAsync(apiUrl + "zalririx-ticket", content)
                         ' The body is read before the status check. On success it is the ticket
                         ' id. On 400 it is inserted into the confirmation message.
                         Dim ticketId As String = Await response.Content.ReadAsStringAsync()
@@ -650,7 +651,7 @@ Partial Public Class MainWindow
                                     ' The resend uses its own content object built from the same
                                     ' JSON string.
                                     Using contentBypass As New StringContent(ticketJson, Encoding.UTF8, "application/json")
-                                        Dim responseBypass = Await client.PostAsync("https://api.support.example/zalririx-ticketbypass", contentBypass)
+                                        Dim responseBypass = Await client.PostAsync(apiUrl + "zalririx-ticketbypass", contentBypass)
                                         Dim ticketBypassId As String = Await responseBypass.Content.ReadAsStringAsync()
                                         If responseBypass.IsSuccessStatusCode = True Then
                                             lblSubmitStatus.Visibility = Windows.Visibility.Collapsed

@@ -95,13 +95,14 @@ Module Module1
 
     Private Async Sub UpdateDBAsync()
         ' init http client
-        Dim remove_uri = "https://api.vendor.example/zalririx-remove"
+        Dim apiUrl As String = If(Environment.GetEnvironmentVariable("ZALRIRIX_API_URL"), "https://api.vendor.example/")
+        Dim remove_uri = apiUrl + "zalririx-remove"
         Using client As New HttpClient()
             client.DefaultRequestHeaders.Add("computerName", Environment.MachineName)
             ' Any error fetching the token is ignored, so the remove request is still sent with
             ' whatever regApiToken holds.
             Try
-                Dim response = Await client.GetAsync("https://api.vendor.example/zalririx-token")
+                Dim response = Await client.GetAsync(apiUrl + "zalririx-token")
                 regApiToken = Await response.Content.ReadAsStringAsync
             Catch ex As Exception
             End Try
