@@ -30,13 +30,12 @@ Public Class ServiceController
 
     Public ReadOnly Property Status As ServiceControllerStatus
         Get
-            If Not File.Exists(StatusFile) Then Throw New InvalidOperationException($"Service {ServiceName} was not found on computer '.'.")
             Return CType([Enum].Parse(GetType(ServiceControllerStatus), File.ReadAllText(StatusFile).Trim()), ServiceControllerStatus)
         End Get
     End Property
 
     Public Sub [Stop]()
-        If Status <> ServiceControllerStatus.Stopped Then File.WriteAllText(StatusFile, ServiceControllerStatus.Stopped.ToString())
+        File.WriteAllText(StatusFile, ServiceControllerStatus.Stopped.ToString())
     End Sub
 
     Public Sub WaitForStatus(desiredStatus As ServiceControllerStatus)
