@@ -65,13 +65,16 @@ Module Module1
             ' The deployment record is removed only when sc reports success with exit code 0.
             If process.ExitCode = 0 Then
                 'send remove deployment to api
-                UpdateDBAsync()
+                Dim removal As Task = UpdateDBAsync()
                 Console.WriteLine($"Successfully deleted service '{serviceName}'.")
-                ' UpdateDBAsync is an Async Sub and is not awaited, so control comes back here at
-                ' its first Await. This pause is the only wait before the process can exit and
-                ' drop the pending requests.
-                Thread.Sleep(5000)
-                Console.WriteLine($"Successfully uninstalled ZalriRix.")
+                ' Control comes back here at the first Await of UpdateDBAsync. The process waits
+                ' for the token fetch and the removal post, and reports a failed removal.
+                Try
+                    removal.Wait()
+                    Console.WriteLine($"Successfully uninstalled ZalriRix.")
+                Catch ex As AggregateException
+                    Console.WriteLine($"Error removing deployment: {ex.InnerException.Message}")
+                End Try
             Else
                 Console.WriteLine($"Error deleting service: {errorOutput}")
             End If
@@ -93,7 +96,7 @@ Module Module1
         Return macAddress
     End Function
 
-    Private Async Sub UpdateDBAsync()
+    Private Async Function UpdateDBAsync() As Task
         ' init http client
         Dim apiUrl As String = If(Environment.GetEnvironmentVariable("ZALRIRIX_API_URL"), "https://api.vendor.example/")
         Dim remove_uri = apiUrl + "zalririx-remove"
@@ -116,5 +119,6 @@ Module Module1
         httpClient.DefaultRequestHeaders.Clear()
         httpClient.DefaultRequestHeaders.Add("auth", regApiToken)
         Dim responseCheck As HttpResponseMessage = Await httpClient.PostAsync(remove_uri, jsonContentRemove)
-    End Sub
+        responseCheck.EnsureSuccessStatusCode()
+    End Function
 End Module
