@@ -18,8 +18,8 @@ Module Module1
                 ' A failure to stop is only reported; the delete below still runs.
                 Try
                     service.Stop()
-                    ' No timeout is given, so this blocks until the service reports Stopped.
-                    service.WaitForStatus(ServiceControllerStatus.Stopped)
+                    ' A service that has not reported Stopped within 30 seconds ends the wait with an error.
+                    service.WaitForStatus(ServiceControllerStatus.Stopped, TimeSpan.FromSeconds(30))
                     Console.WriteLine($"Service '{serviceName}' stopped successfully.")
                 Catch ex As Exception
                     Console.WriteLine($"Error stopping service '{serviceName}': {ex.Message}")

@@ -38,8 +38,10 @@ Public Class ServiceController
         File.WriteAllText(StatusFile, ServiceControllerStatus.Stopped.ToString())
     End Sub
 
-    Public Sub WaitForStatus(desiredStatus As ServiceControllerStatus)
+    Public Sub WaitForStatus(desiredStatus As ServiceControllerStatus, timeout As TimeSpan)
+        Dim waited As Stopwatch = Stopwatch.StartNew()
         While Status <> desiredStatus
+            If waited.Elapsed > timeout Then Throw New TimeoutException("Time out has expired and the operation has not been completed.")
             Threading.Thread.Sleep(250)
         End While
     End Sub
