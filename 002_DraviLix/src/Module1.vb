@@ -18,7 +18,7 @@ Module Module1
                 ' A failure to stop is only reported; the delete below still runs.
                 Try
                     service.Stop()
-                    ' A service that has not reported Stopped within 30 seconds ends the wait with an error.
+                    ' The wait ends with an error if the service has not stopped in 30 seconds.
                     service.WaitForStatus(ServiceControllerStatus.Stopped, TimeSpan.FromSeconds(30))
                     Console.WriteLine($"Service '{serviceName}' stopped successfully.")
                 Catch ex As Exception
