@@ -3,7 +3,6 @@ Imports System.Text
 Imports Newtonsoft.Json
 Imports System.ServiceProcess
 Imports System.Net.NetworkInformation
-Imports System.Threading
 
 Module Module1
     Private httpClient As HttpClient
