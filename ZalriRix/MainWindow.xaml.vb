@@ -32,13 +32,13 @@ Partial Public Class MainWindow
     ''' Deactivated fires when the window loses activation, so an open priority dropdown closes
     ''' instead of staying open over another application.
     ''' </summary>
-    Private Sub MainWindow_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivated
+    Private Sub MainWindow_Deactivated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivated
         If imgPriorityMenu.Visibility = Windows.Visibility.Visible Then
             imgPriorityMenu.Visibility = Windows.Visibility.Collapsed
             btnMedium.Visibility = Windows.Visibility.Collapsed
             btnHigh.Visibility = Windows.Visibility.Collapsed
             btnCritical.Visibility = Windows.Visibility.Collapsed
-            imgPriority.Source = New BitmapImage(New Uri("pack://application:,,,/Resources/HDBPriority.png", UriKind.Absolute)) 'LostFocus
+            imgPriority.Source = New BitmapImage(New Uri("pack://application:,,,/Resources/HDBPriority.png", UriKind.Absolute)) 'Deactivated
         End If
     End Sub
     Private Sub btnAttachment_MouseEnter(sender As Object, e As Input.MouseEventArgs)
