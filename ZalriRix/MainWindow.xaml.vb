@@ -601,33 +601,33 @@ Partial Public Class MainWindow
             Dim attachmentDataBase64 As String = "emptyPath"
 
             Try
-            If Not screenshotPath Is "emptyPath" Then
-                screenshotDataBase64 = Convert.ToBase64String(IO.File.ReadAllBytes(screenshotPath))
-            End If
+                If Not screenshotPath Is "emptyPath" Then
+                    screenshotDataBase64 = Convert.ToBase64String(IO.File.ReadAllBytes(screenshotPath))
+                End If
 
-            If Not attachmentPath Is "emptyPath" Then
-                attachmentDataBase64 = Convert.ToBase64String(IO.File.ReadAllBytes(attachmentPath))
-            End If
+                If Not attachmentPath Is "emptyPath" Then
+                    attachmentDataBase64 = Convert.ToBase64String(IO.File.ReadAllBytes(attachmentPath))
+                End If
 
 
-            ' The priority buttons copy their localized Content into lblPriority, so matching
-            ' against the same resources gives 1 to 3. "0" remains only if the label matches none
-            ' of them.
-            Dim ticketPriority As String = "0"
-            If lblPriority.Content = My.Resources.MediumPriority Then
-                ticketPriority = "1"
-            End If
-            If lblPriority.Content = My.Resources.HighPriority Then
-                ticketPriority = "2"
-            End If
-            If lblPriority.Content = My.Resources.CriticalPriority Then
-                ticketPriority = "3"
-            End If
+                ' The priority buttons copy their localized Content into lblPriority, so matching
+                ' against the same resources gives 1 to 3. "0" remains only if the label matches none
+                ' of them.
+                Dim ticketPriority As String = "0"
+                If lblPriority.Content = My.Resources.MediumPriority Then
+                    ticketPriority = "1"
+                End If
+                If lblPriority.Content = My.Resources.HighPriority Then
+                    ticketPriority = "2"
+                End If
+                If lblPriority.Content = My.Resources.CriticalPriority Then
+                    ticketPriority = "3"
+                End If
 
-            Dim ticket = New With {.computerName = Environment.MachineName, .userName = Environment.UserDomainName + "\" + Environment.UserName, .name = txtName.Text, .phone = txtPhone.Text, .email = txtEmail.Text, .subject = txtSubject.Text, .description = txtDescription.Text, .priority = ticketPriority, .screenshotData = screenshotDataBase64, .screenshotName = screenshotPath, .attachmentData = attachmentDataBase64, .attachmentName = attachmentPath}
-            Dim ticketJson As String = JsonConvert.SerializeObject(ticket)
+                Dim ticket = New With {.computerName = Environment.MachineName, .userName = Environment.UserDomainName + "\" + Environment.UserName, .name = txtName.Text, .phone = txtPhone.Text, .email = txtEmail.Text, .subject = txtSubject.Text, .description = txtDescription.Text, .priority = ticketPriority, .screenshotData = screenshotDataBase64, .screenshotName = screenshotPath, .attachmentData = attachmentDataBase64, .attachmentName = attachmentPath}
+                Dim ticketJson As String = JsonConvert.SerializeObject(ticket)
 
-            'FINAL API CALL
+                'FINAL API CALL
                 Using client = New HttpClient()
                     client.DefaultRequestHeaders.Add("auth", regApiToken)
                     Using content As New StringContent(ticketJson, Encoding.UTF8, "application/json")
