@@ -611,8 +611,8 @@ Partial Public Class MainWindow
 
 
                 ' The priority buttons copy their localized Content into lblPriority, so matching
-                ' against the same resources gives 1 to 3. "0" remains only if the label matches none
-                ' of them.
+                ' against the same resources gives 1 to 3. "0" remains only if the label matches
+                ' none of them.
                 Dim ticketPriority As String = "0"
                 If lblPriority.Content = My.Resources.MediumPriority Then
                     ticketPriority = "1"
